@@ -649,7 +649,7 @@ ErrorHandler:
         m_helpTexts.Add(ProgressBar1.Name, YSUtil_GetHelpForControl(m_langStrings, 25))
     End Sub
 
-    Private Sub frameSettings_MouseMove(ByRef Button As Short, ByRef Shift As Short, ByRef X As Single, ByRef Y As Single)
+    Private Sub frameSettings_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles frameSettings.MouseMove
         HandleMouseMove(frameSettings.Name)
     End Sub
 
@@ -657,7 +657,7 @@ ErrorHandler:
         HandleMouseMove(lblSortBy.Name)
     End Sub
 
-    Private Sub cboSortBy_MouseMove(ByRef Button As Short, ByRef Shift As Short, ByRef X As Single, ByRef Y As Single)
+    Private Sub cboSortBy_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles cboSortBy.MouseMove
         HandleMouseMove(cboSortBy.Name)
     End Sub
 
@@ -669,11 +669,11 @@ ErrorHandler:
         HandleMouseMove(lstSortFolders.Name)
     End Sub
 
-    Private Sub cmdChooseSingleFolder_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs)
+    Private Sub cmdChooseSingleFolder_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles cmdChooseSingleFolder.MouseMove
         HandleMouseMove(cmdChooseSingleFolder.Name)
     End Sub
 
-    Private Sub cmdChooseMultiFolder_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs)
+    Private Sub cmdChooseMultiFolder_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles cmdChooseMultiFolder.MouseMove
         HandleMouseMove(cmdChooseMultiFolder.Name)
     End Sub
 
@@ -685,11 +685,11 @@ ErrorHandler:
         HandleMouseMove(chkSwapNames.Name)
     End Sub
 
-    Private Sub cmdPerformSort_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs)
+    Private Sub cmdPerformSort_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles cmdPerformSort.MouseMove
         HandleMouseMove(cmdPerformSort.Name)
     End Sub
 
-    Private Sub frameProgress_MouseMove(ByRef Button As Short, ByRef Shift As Short, ByRef X As Single, ByRef Y As Single)
+    Private Sub frameProgress_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles frameProgress.MouseMove
         HandleMouseMove(frameProgress.Name)
     End Sub
 
