@@ -30,25 +30,26 @@ Namespace ElnetoShared
         ''' picked folders, keyed EntryId &amp; ":" &amp; StoreId, and returns True.
         ''' </summary>
         Public Function PickOutlookFolders(ByVal outlookApplication As Outlook.Application, ByVal multiSelect As Boolean, ByRef folders As Dictionary(Of String, CFolder), ByVal prompt As String, ByVal unused As String) As Boolean
-            Dim dialog As New Form With {.Text = "Choose Folders", .FormBorderStyle = FormBorderStyle.FixedDialog, .ClientSize = New Drawing.Size(320, 260)}
-            Dim lblPrompt As New Label With {.Text = prompt, .Location = New Drawing.Point(8, 8), .Size = New Drawing.Size(304, 30)}
-            Dim lstFolders As New ListBox With {.Location = New Drawing.Point(8, 40), .Size = New Drawing.Size(304, 176), .DisplayMember = "Name"}
-            Dim cmdOK As New Button With {.Text = "OK", .DialogResult = DialogResult.OK, .Location = New Drawing.Point(156, 226)}
-            Dim cmdCancel As New Button With {.Text = "Cancel", .DialogResult = DialogResult.Cancel, .Location = New Drawing.Point(237, 226)}
-            dialog.Controls.AddRange(New Control() {lblPrompt, lstFolders, cmdOK, cmdCancel})
-            dialog.AcceptButton = cmdOK
-            dialog.CancelButton = cmdCancel
-            If multiSelect Then lstFolders.SelectionMode = SelectionMode.MultiExtended
-            For Each folder As Outlook.MAPIFolder In outlookApplication.GetNamespace("MAPI").Folders
-                Dim index As Integer = lstFolders.Items.Add(folder)
-                If folders.ContainsKey(folder.EntryID & ":" & folder.StoreID) Then lstFolders.SetSelected(index, True)
-            Next
-            If dialog.ShowDialog() <> DialogResult.OK Then Return False
-            folders.Clear()
-            For Each folder As Outlook.MAPIFolder In lstFolders.SelectedItems
-                folders.Add(folder.EntryID & ":" & folder.StoreID, New CFolder With {.Name = folder.Name, .EntryId = folder.EntryID, .StoreId = folder.StoreID})
-            Next
-            Return True
+            Using dialog As New Form With {.Text = "Choose Folders", .FormBorderStyle = FormBorderStyle.FixedDialog, .ClientSize = New Drawing.Size(320, 260)}
+                Dim lblPrompt As New Label With {.Text = prompt, .Location = New Drawing.Point(8, 8), .Size = New Drawing.Size(304, 30)}
+                Dim lstFolders As New ListBox With {.Location = New Drawing.Point(8, 40), .Size = New Drawing.Size(304, 176), .DisplayMember = "Name"}
+                Dim cmdOK As New Button With {.Text = "OK", .DialogResult = DialogResult.OK, .Location = New Drawing.Point(156, 226)}
+                Dim cmdCancel As New Button With {.Text = "Cancel", .DialogResult = DialogResult.Cancel, .Location = New Drawing.Point(237, 226)}
+                dialog.Controls.AddRange(New Control() {lblPrompt, lstFolders, cmdOK, cmdCancel})
+                dialog.AcceptButton = cmdOK
+                dialog.CancelButton = cmdCancel
+                If multiSelect Then lstFolders.SelectionMode = SelectionMode.MultiExtended
+                For Each folder As Outlook.MAPIFolder In outlookApplication.GetNamespace("MAPI").Folders
+                    Dim index As Integer = lstFolders.Items.Add(folder)
+                    If folders.ContainsKey(folder.EntryID & ":" & folder.StoreID) Then lstFolders.SetSelected(index, True)
+                Next
+                If dialog.ShowDialog() <> DialogResult.OK Then Return False
+                folders.Clear()
+                For Each folder As Outlook.MAPIFolder In lstFolders.SelectedItems
+                    folders.Add(folder.EntryID & ":" & folder.StoreID, New CFolder With {.Name = folder.Name, .EntryId = folder.EntryID, .StoreId = folder.StoreID})
+                Next
+                Return True
+            End Using
         End Function
     End Class
 
