@@ -250,9 +250,10 @@ ErrorHandler:
                                     fChar = Strings.Left(outlookItem.FileAs, 1)
                                     lChar = Strings.Right(outlookItem.FileAs, 1)
                                     ' Quotes are stripped only when FileAs both starts and ends
-                                    ' with one. Example: "'Smith, John'" becomes "Smith, John".
+                                    ' with one. Example: "'Smith, John'" becomes "Smith, John", and
+                                    ' a lone "'" becomes empty.
                                     If fChar = "'" And lChar = "'" Then
-                                        tmp = Mid(outlookItem.FileAs, 2, Len(outlookItem.FileAs) - 2)
+                                        tmp = Mid(outlookItem.FileAs, 2, Math.Max(Len(outlookItem.FileAs) - 2, 0))
                                         outlookItem.FileAs = tmp
                                         saveChanges = True
                                         'Need to strip out the single quotes, then reconstruct the FirstName, LastName, and Company Name based on the stripped FileAs name

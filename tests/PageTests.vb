@@ -163,11 +163,11 @@ Public Class PageTests
     End Sub
 
     <Fact> Public Sub StripQuotesOnlyWhereFileAsIsQuotedAtBothEnds()
-        WriteFolder("Contacts", Contact("'Brown, Bob'", "'Bob", "Brown'", ""), Contact("'Solo", "'Al", "Jones'", ""), Contact("'X'", "'", "'", ""))
+        WriteFolder("Contacts", Contact("'Brown, Bob'", "'Bob", "Brown'", ""), Contact("'Solo", "'Al", "Jones'", ""), Contact("'X'", "'", "'", ""), Contact("'", "Al", "Jones", ""))
         SaveFolders("Contacts")
         SaveSetting(YSUtil_GetAppTitle, Section, "StripSingleQuotes", "1")
-        Assert.Equal("Updated 2 items in 1 folder", Update(5))
-        Assert.Equal({Contact("Brown, Bob", "Bob", "Brown", "", "'Brown, Bob'"), Contact("'Solo", "'Al", "Jones'", ""), Contact("X", "", "", "", "'X'")}, ReadFolder("Contacts"))
+        Assert.Equal("Updated 3 items in 1 folder", Update(5))
+        Assert.Equal({Contact("Brown, Bob", "Bob", "Brown", "", "'Brown, Bob'"), Contact("'Solo", "'Al", "Jones'", ""), Contact("X", "", "", "", "'X'"), Contact("", "Al", "Jones", "", "'")}, ReadFolder("Contacts"))
     End Sub
 
     <Fact> Public Sub SwapNamesRunsBeforeTheFormat()
