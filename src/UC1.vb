@@ -299,12 +299,12 @@ ErrorHandler:
                                 LastLineNumber = 18
                                 NewFileAs = ""
                                 CompanyAndName = ""
-                                ' These literal indexes match the m_sortBy constants and the item
-                                ' order added to cboSortBy in LoadValues. Reordering the combo
-                                ' items changes which format each index produces. Index 5 and an
-                                ' unselected combo (-1) match no branch, so NewFileAs stays empty
-                                ' and FileAs is left alone.
-                                If sortByIndex = 3 Then
+                                ' The m_sortBy constants match the item order added to cboSortBy
+                                ' in LoadValues. Reordering the combo items changes which format
+                                ' each index produces. m_sortByNoChange and an unselected combo
+                                ' (-1) match no branch, so NewFileAs stays empty and FileAs is
+                                ' left alone.
+                                If sortByIndex = m_sortByLastNameFirstNameCompanyName Then
                                     If outlookItem.LastName <> "" Then
                                         NewFileAs = outlookItem.LastName
                                         If outlookItem.FirstName <> "" Then
@@ -327,7 +327,7 @@ ErrorHandler:
                                             NewFileAs = outlookItem.CompanyName
                                         End If
                                     End If
-                                ElseIf sortByIndex = 4 Then
+                                ElseIf sortByIndex = m_sortByCompanyNameLastNameFirstName Then
                                     If outlookItem.LastName <> "" Then
                                         CompanyAndName = outlookItem.LastName
                                         If outlookItem.FirstName <> "" Then
@@ -338,8 +338,8 @@ ErrorHandler:
                                             CompanyAndName = outlookItem.FirstName
                                         End If
                                     End If
-                                    ' With index 4, a contact that has a name but no company keeps
-                                    ' an empty NewFileAs, so its FileAs is not rewritten. Example:
+                                    ' Here a contact that has a name but no company keeps an
+                                    ' empty NewFileAs, so its FileAs is not rewritten. Example:
                                     ' Last "Smith", First "John", Company "Acme" gives "Acme
                                     ' (Smith, John)". No names and Company "Acme" gives "Acme".
                                     If CompanyAndName <> "" Then
@@ -351,11 +351,11 @@ ErrorHandler:
                                             NewFileAs = outlookItem.CompanyName
                                         End If
                                     End If
-                                ElseIf sortByIndex = 2 Then
+                                ElseIf sortByIndex = m_sortByCompanyName Then
                                     If outlookItem.CompanyName <> "" Then
                                         NewFileAs = outlookItem.CompanyName
                                     End If
-                                ElseIf sortByIndex = 0 Then
+                                ElseIf sortByIndex = m_sortByLastNameFirstName Then
                                     If outlookItem.LastName <> "" Then
                                         NewFileAs = outlookItem.LastName
                                         If outlookItem.FirstName <> "" Then
@@ -366,7 +366,7 @@ ErrorHandler:
                                             NewFileAs = outlookItem.FirstName
                                         End If
                                     End If
-                                ElseIf sortByIndex = 1 Then
+                                ElseIf sortByIndex = m_sortByFirstNameLastName Then
                                     If outlookItem.FirstName <> "" Then
                                         NewFileAs = outlookItem.FirstName
                                         If outlookItem.LastName <> "" Then
@@ -545,9 +545,9 @@ ErrorHandler:
         cboSortBy.Items.Add("Last Name, First Name (Company Name)")
         cboSortBy.Items.Add("Company Name (Last Name, First Name)")
         cboSortBy.Items.Add("Do not change the sort order")
-        ' The default format is index 3. A stored index outside -1 to 5 raises an error when
-        ' assigned, and the error handler then skips the rest of LoadValues.
-        cboSortBy.SelectedIndex = CInt(GetSetting(YSUtil_GetAppTitle, m_section, "SortByIndex", "3"))
+        ' A stored index outside -1 to m_sortByNoChange raises an error when assigned, and the
+        ' error handler then skips the rest of LoadValues.
+        cboSortBy.SelectedIndex = CInt(GetSetting(YSUtil_GetAppTitle, m_section, "SortByIndex", CStr(m_sortByLastNameFirstNameCompanyName)))
 
         LastLineNumber = 6
         lblFolderName.Text = ""
