@@ -76,23 +76,13 @@ ErrorHandler:
         ' On success the list box is rebuilt from m_searchFolderList and the page is marked dirty.
         ' The new folders are stored only when Apply runs.
         If ep.PickOutlookFolders(OutlookApplication, True, m_searchFolderList, YSUtil_GetHelpForControl(m_langStrings, 1), "") = True Then
-            Dim FolderEntryId, FolderStoreId, FolderName As String
             Dim en As Dictionary(Of String, CFolder).Enumerator
             Dim en2 As KeyValuePair(Of String, CFolder)
-            Dim aFolder As CFolder
             lstSortFolders.Items.Clear()
             en = m_searchFolderList.GetEnumerator
             While en.MoveNext()
                 en2 = en.Current
-                FolderEntryId = en2.Value.EntryId
-                FolderStoreId = en2.Value.StoreId
-                FolderName = en2.Value.Name
-                lstSortFolders.Items.Add((FolderName))
-                aFolder = New CFolder
-                aFolder.Name = FolderName
-                aFolder.EntryId = FolderEntryId
-                aFolder.StoreId = FolderStoreId
-                aFolder = Nothing
+                lstSortFolders.Items.Add(en2.Value.Name)
             End While
             en.Dispose()
             SetDirty()
@@ -113,23 +103,13 @@ ErrorHandler:
         OutlookApplication = m_host.OutlookApplication
         ' Same as the multi-folder handler except that False is passed to the picker.
         If ep.PickOutlookFolders(OutlookApplication, False, m_searchFolderList, YSUtil_GetHelpForControl(m_langStrings, 1), "") = True Then
-            Dim FolderEntryId, FolderStoreId, FolderName As String
             Dim en As Dictionary(Of String, CFolder).Enumerator
             Dim en2 As KeyValuePair(Of String, CFolder)
-            Dim aFolder As CFolder
             lstSortFolders.Items.Clear()
             en = m_searchFolderList.GetEnumerator
             While en.MoveNext()
                 en2 = en.Current
-                FolderEntryId = en2.Value.EntryId
-                FolderStoreId = en2.Value.StoreId
-                FolderName = en2.Value.Name
-                lstSortFolders.Items.Add((FolderName))
-                aFolder = New CFolder
-                aFolder.Name = FolderName
-                aFolder.EntryId = FolderEntryId
-                aFolder.StoreId = FolderStoreId
-                aFolder = Nothing
+                lstSortFolders.Items.Add(en2.Value.Name)
             End While
             en.Dispose()
             SetDirty()
@@ -159,7 +139,6 @@ ErrorHandler:
         Dim outlookItems As Outlook.Items
         Dim itmx As Object
         Dim outlookItem As Outlook.ContactItem
-        Dim conItem As Object
         Dim FolderEntryId, FolderStoreId, FolderName As String
         Dim saveChanges As Boolean
         Dim curItemIndex As Integer
@@ -402,7 +381,6 @@ ErrorHandler:
                                 End If
 
                                 outlookItem = Nothing
-                                conItem = Nothing
                             End If
                             itmx = Nothing
                         Next curItemIndex
