@@ -155,8 +155,8 @@ ErrorHandler:
         Dim fChar, lChar As String
         Dim sortByIndex As Integer
         Dim tmp As String
-        Dim i2 As Integer
-        Dim cnt2 As Integer
+        Dim folderIndex As Integer
+        Dim itemCount As Integer
         On Error GoTo ErrorHandler
 
         ' The sort reads the folder list, SwapNames and StripSingleQuotes back from saved settings
@@ -177,10 +177,10 @@ ErrorHandler:
         ' Any nonzero stored CheckState counts as on, including the indeterminate value 2.
         SwapNames = CInt(GetSetting(YSUtil_GetAppTitle, m_section, "SwapNames", CStr(0)))
         StripSingleQuotes = CInt(GetSetting(YSUtil_GetAppTitle, m_section, "StripSingleQuotes", CStr(0)))
-        For i2 = 0 To cnt - 1
-            FolderName = GetSetting(YSUtil_GetAppTitle, m_section, "FolderName" & CStr(i2), "Not Found")
-            FolderEntryId = GetSetting(YSUtil_GetAppTitle, m_section, "FolderEntryId" & CStr(i2), "Not Found")
-            FolderStoreId = GetSetting(YSUtil_GetAppTitle, m_section, "FolderStoreId" & CStr(i2), "Not Found")
+        For folderIndex = 0 To cnt - 1
+            FolderName = GetSetting(YSUtil_GetAppTitle, m_section, "FolderName" & CStr(folderIndex), "Not Found")
+            FolderEntryId = GetSetting(YSUtil_GetAppTitle, m_section, "FolderEntryId" & CStr(folderIndex), "Not Found")
+            FolderStoreId = GetSetting(YSUtil_GetAppTitle, m_section, "FolderStoreId" & CStr(folderIndex), "Not Found")
             ' A folder slot missing its name or entry ID is skipped. It still counts toward cnt in
             ' the final message.
             If FolderName <> "Not Found" And FolderEntryId <> "Not Found" Then
@@ -211,8 +211,8 @@ ErrorHandler:
                         WriteToLog("cmdPerfromSort", "Working on folder " & MAPIFolder.Name & " with " & CStr(outlookItems.Count) & " items, sorting by " & cboSortBy.SelectedText & "(" & CStr(sortByIndex) & ")")
                         ' The count is read once before the loop, so the loop bound does not
                         ' follow later changes to the collection.
-                        cnt2 = outlookItems.Count
-                        For curItemIndex = 1 To cnt2
+                        itemCount = outlookItems.Count
+                        For curItemIndex = 1 To itemCount
                             ProgressBar1.Value = curItemIndex
                             ProgressBar1.Refresh()
                             itmx = outlookItems.Item(curItemIndex)
@@ -389,7 +389,7 @@ ErrorHandler:
                 End If
                 MAPIFolder = Nothing
             End If
-        Next i2
+        Next folderIndex
         ProgressBar1.Value = ProgressBar1.Minimum
         ProgressBar1.Enabled = False
         ' cnt is the number of configured folder slots, including any that were skipped or could
